@@ -100,10 +100,11 @@ Public Class JobTests
                                                                       Dim rich = s.Cell("A1").RichText
                                                                       rich.AddText("x")
                                                                       rich.AddText("濛").SetFontName("Mojikyo M101")
+                                                                      rich.AddText("溂").SetFontName("Mojikyo M104")
                                                                       rich.AddText("濛")
                                                                   End Sub)))
         ui.Click("btMojikyoCharToNum")
-        Assert.Equal({"x@Calibri|&M004264;@Century|濛@Calibri"}, SaveAndRead("A1"))
+        Assert.Equal({"x@Calibri|&M004264;&M021123;@Century|濛@Calibri"}, SaveAndRead("A1"))
         Assert.Single(ui.Messages)
     End Sub
 

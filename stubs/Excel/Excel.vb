@@ -113,7 +113,7 @@ Public Class Characters
             ' The new text takes the font of the first character it replaces, as in Excel.
             Dim chars = Read()
             Dim at As Integer = Math.Min(start, chars.Count)
-            Dim font As String = If(at < chars.Count, chars(at).Font, If(at > 0, chars(at - 1).Font, cell.Style.Font.FontName))
+            Dim font As String = If(at < chars.Count, chars(at).Font, cell.Style.Font.FontName)
             chars.RemoveRange(at, Slice(chars).Count)
             chars.InsertRange(at, value.Select(Function(c) (c, font)))
             Write(chars)
