@@ -124,8 +124,7 @@ Public Class Characters
 
     Friend Property FontName As String
         Get
-            Dim chars = Slice(Read())
-            Return If(chars.Any(), chars(0).Font, cell.Style.Font.FontName)
+            Return Slice(Read())(0).Font
         End Get
         Set(value As String)
             Dim chars = Read()
