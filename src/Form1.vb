@@ -43,10 +43,9 @@ Public Class Form1
                 If (.ShowDialog() = DialogResult.OK) Then
                     pstrFileName = .FileName
                     ' With no dot in the path, LastIndexOf returns -1 and the whole name is
-                    ' compared. The comparison is case-sensitive, so "BOOK.XLSX" is ignored
-                    ' without a message.
+                    ' compared. The extension is compared in lower case, so "BOOK.XLSX" opens too.
                     pint = pstrFileName.LastIndexOf(CType(".", Char))
-                    pstrFileType = pstrFileName.Substring(pint + 1)
+                    pstrFileType = pstrFileName.Substring(pint + 1).ToLower()
 
                     If (pstrFileType = "xlsx" Or pstrFileType = "xlsm" Or pstrFileType = "xls" Or pstrFileType = "txt" Or pstrFileType = "ods") Then
                         ' Excel is started only for the first book. blXlApp is cleared again when
@@ -112,6 +111,8 @@ Public Class Form1
             ' Quit runs after both Yes and No, so Excel ends whether or not the save went ahead.
             If (xlApp IsNot Nothing) Then
                 xlApp.Quit()
+                xlBook1 = Nothing
+                xlBooks = Nothing
                 xlApp = Nothing
             End If
 
