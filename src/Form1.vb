@@ -44,7 +44,7 @@ Public Class Form1
                     pstrFileName = .FileName
                     ' With no dot in the path, LastIndexOf returns -1 and the whole name is
                     ' compared. The extension is compared in lower case, so "BOOK.XLSX" opens too.
-                    pint = pstrFileName.LastIndexOf(CType(".", Char))
+                    pint = pstrFileName.LastIndexOf("."c)
                     pstrFileType = pstrFileName.Substring(pint + 1).ToLower()
 
                     If (pstrFileType = "xlsx" Or pstrFileType = "xlsm" Or pstrFileType = "xls" Or pstrFileType = "txt" Or pstrFileType = "ods") Then
@@ -289,7 +289,7 @@ Public Class Form1
 
 
                         ' IndexOf で "Mojikyo M" を検索して、先頭(0)にあれば変換する（見つかる位置を返し、無いときは-1を返す）
-                        If Not (fontMojikyoName.IndexOf(CType("Mojikyo M", String)) <> 0) Then
+                        If fontMojikyoName.IndexOf("Mojikyo M") = 0 Then
 
                             Dim strNoM4 As String = MJK.F_CharNumber(fontMojikyoName, tmpChars)
 
@@ -345,7 +345,7 @@ Public Class Form1
             Dim ff As FontFamily
 
             For Each ff In ifc.Families
-                If ff.Name.IndexOf(CType("Mojikyo M", String)) = 0 Then
+                If ff.Name.IndexOf("Mojikyo M") = 0 Then
                     ' Each name is followed by a comma, so the string always ends in ",".
                     strMojikyoFonts = strMojikyoFonts + ff.Name + ","
                 End If
@@ -355,7 +355,7 @@ Public Class Form1
             If strMojikyoFonts <> "" Then
                 ' Because of the trailing comma, the last array element is empty. The conversion
                 ' loop relies on this.
-                MojikyoFont = strMojikyoFonts.Split(Convert.ToChar(","))
+                MojikyoFont = strMojikyoFonts.Split(","c)
             Else
                 MessageBox.Show("Mojikyoフォントがありません。", "Mojikyoフォント")
             End If
