@@ -143,8 +143,7 @@ Public Class Form1
                 .CheckPathExists = True
                 .CheckFileExists = False
                 If (.ShowDialog() = DialogResult.OK) Then
-                    Dim strPath As String = .FileName
-                    xlBook1.SaveAs(strPath)
+                    xlBook1.SaveAs(.FileName)
                 End If
             End With
         Catch ex As Exception
@@ -181,7 +180,6 @@ Public Class Form1
             Dim cntCells As Integer
             Dim tmpChars As String
             Dim tmpLastChars As String
-            Dim lenCell As Integer
 
             Dim blMojikyoF3 As Boolean
             Dim strMojikyoChar As String
@@ -192,7 +190,6 @@ Public Class Form1
             For Each rngCell As Excel.Range In rngSelect
                 With rngCell
                     cntCells = .Characters.Count
-                    Dim idxCells As Integer = 0
                     Dim idxMojiCnt As Integer = 0
 
                     ' A code such as "&M012345;" is 9 characters, so the loop runs only while at
@@ -239,7 +236,6 @@ Public Class Form1
                         End If
                         cntCells = cntCells - 1
 
-                        idxCells = idxCells + 1
                         idxMojiCnt = idxMojiCnt + 1
 
                     Loop
