@@ -181,7 +181,7 @@ Public Class Form1
             Dim tmpChars As String
             Dim tmpLastChars As String
 
-            Dim blMojikyoF3 As Boolean
+            Dim blMojikyoFontInstalled As Boolean
             Dim strMojikyoChar As String
             Dim strMojikyoFontName As String
             Dim idxFontNM As Integer
@@ -200,7 +200,7 @@ Public Class Form1
                         tmpLastChars = .Characters(idxMojiCnt + 9, 1).Text
                         If tmpChars = "&" And tmpLastChars = ";" Then
                             strMojikyoNumber = .Characters(idxMojiCnt + 1, 9).Text
-                            blMojikyoF3 = False
+                            blMojikyoFontInstalled = False
 
                             ' Substring(2, 6) takes the six digits after "&M", e.g. "&M012345;"
                             ' gives "012345".
@@ -212,12 +212,12 @@ Public Class Form1
                             ' by the Catch below.
                             For idxFontNM = 0 To (MojikyoFont.Length - 1) - 1
                                 If strMojikyoFontName = MojikyoFont(idxFontNM) Then
-                                    blMojikyoF3 = True
+                                    blMojikyoFontInstalled = True
                                     Exit For
                                 End If
                             Next
 
-                            If blMojikyoF3 = True Then
+                            If blMojikyoFontInstalled = True Then
                                 strMojikyoChar = MJK.F_NumberChar(strMojikyoNumber.Substring(2, 6))
                                 ' Nine characters become one glyph, so the characters after it
                                 ' shift left by 8. The next pass, at idxMojiCnt + 1, starts just
